@@ -1,0 +1,21 @@
+#!/usr/bin/env bash
+# Builds both programs, their stand-ins and their tests; "./build.sh test" then runs all tests
+# under Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+
+tests=(001_MortgageCalc/tests/MortgageCalc.Tests.vbproj)
+
+for project in "${tests[@]}"; do
+  dotnet build -nologo -v q "$project"
+done
+
+[ "${1:-}" = test ] || exit 0
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
+status=0
+for project in "${tests[@]}"; do
+  dll="$(dirname "$project")/bin/Debug/net48/$(basename "${project%.*}").dll"
+  xvfb-run -a -s "-screen 0 800x600x24" mono "$runner" "$dll" || status=1
+done
+exit $status

@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 
-tests=(001_MortgageCalc/tests/MortgageCalc.Tests.vbproj)
+tests=(001_MortgageCalc/tests/MortgageCalc.Tests.vbproj 002_YATM/tests/YaTM.Tests.csproj)
 
 for project in "${tests[@]}"; do
   dotnet build -nologo -v q "$project"
@@ -16,6 +16,6 @@ runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 status=0
 for project in "${tests[@]}"; do
   dll="$(dirname "$project")/bin/Debug/net48/$(basename "${project%.*}").dll"
-  xvfb-run -a -s "-screen 0 800x600x24" mono "$runner" "$dll" || status=1
+  xvfb-run -a -s "-screen 0 800x600x24" mono "$runner" "$dll" -noshadow || status=1
 done
 exit $status

@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using Microsoft.WindowsCE.Forms;
 using YATM.ToolHelp;
 using YATM;
+using FILETIME = YATM.ToolHelp.FILETIME;
 
 namespace YATM
 {

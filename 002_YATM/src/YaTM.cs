@@ -580,7 +580,8 @@ namespace YATM
 			this.iconList.SetListViewImageList(taskListViewHandle);
 			if(this.checkBoxSM.Checked)
 			{
-				this.Hide();
+				// Hidden once shown: a form hidden while it loads is shown all the same.
+				this.BeginInvoke(new MethodInvoker(this.Hide));
 			}
 		}
 
@@ -782,7 +783,13 @@ namespace YATM
 
 		private void timerFolks_Tick(object sender, EventArgs e)
 		{
-			Application.Exit();
+			// Exiting inside the message box's modal loop would leave the main loop running, so the
+			// box is closed instead and timer_Tick exits once it returns.
+			for (int i = Application.OpenForms.Count - 1; i >= 0; i--)
+			{
+				if (Application.OpenForms[i] != this)
+					Application.OpenForms[i].Close();
+			}
 		}
 
 		private void InitializeComponent()

@@ -25,8 +25,8 @@ namespace YATM.Tests
 			Environment.SetEnvironmentVariable("WINCE_POWER_SUPPLY", Path.Combine(Root, "power"));
 		}
 
-		/// <summary>Starts the program, hands its form to whileRunning, then closes it.</summary>
-		public static void Run(Action<YaTM> whileRunning)
+		/// <summary>Starts the program, hands its form to whileRunning, then closes it unless told not to.</summary>
+		public static void Run(Action<YaTM> whileRunning, bool close = true)
 		{
 			Exception failure = null;
 			Thread t = new Thread(() =>
@@ -46,7 +46,7 @@ namespace YATM.Tests
 						{
 							failure = ex;
 						}
-						if (!f.IsDisposed)
+						if (close && !f.IsDisposed)
 							f.Close();
 					};
 					timer.Start();
@@ -60,7 +60,7 @@ namespace YATM.Tests
 			t.IsBackground = true;
 			t.SetApartmentState(ApartmentState.STA);
 			t.Start();
-			if (!t.Join(120000))
+			if (!t.Join(60000))
 				throw new TimeoutException("YaTM did not close");
 			if (failure != null)
 				throw new Exception(failure.ToString(), failure);
@@ -89,8 +89,10 @@ namespace YATM.Tests
 				.Select(i => i.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text).ToArray()).ToArray();
 		}
 
+		/// <summary>Selects the task's row alone, as a tap on it does.</summary>
 		public static void Select(YaTM f, int pid)
 		{
+			f.listViewTasks.SelectedItems.Clear();
 			f.listViewTasks.Items.Cast<ListViewItem>().Single(i => i.SubItems[1].Text == pid.ToString()).Selected = true;
 		}
 
@@ -120,7 +122,7 @@ namespace YATM.Tests
 				{
 					failure = ex;
 				}
-				Button b = f.Controls.OfType<Button>().FirstOrDefault(o => o.DialogResult == answer);
+				Button b = f.Controls.OfType<Button>().FirstOrDefault(o => answer != DialogResult.None && o.Text.Replace("&", "") == answer.ToString());
 				if (b != null)
 					b.PerformClick();
 				else if (f.Visible)

@@ -850,6 +850,7 @@ namespace YATM
 			// 
 			// buttonActivate
 			// 
+			this.buttonActivate.Font = new System.Drawing.Font("Tahoma", 8F, System.Drawing.FontStyle.Regular);
 			this.buttonActivate.Location = new System.Drawing.Point(46, 226);
 			this.buttonActivate.Size = new System.Drawing.Size(72, 20);
 			this.buttonActivate.Text = "Activate";
@@ -910,6 +911,7 @@ namespace YATM
 			// 
 			// buttonKill
 			// 
+			this.buttonKill.Font = new System.Drawing.Font("Tahoma", 8F, System.Drawing.FontStyle.Regular);
 			this.buttonKill.Location = new System.Drawing.Point(126, 226);
 			this.buttonKill.Size = new System.Drawing.Size(72, 20);
 			this.buttonKill.Text = "Kill";

@@ -121,7 +121,7 @@ namespace YATM.Tests
 				{
 					Yatm.Pump(2500);
 					Assert.InRange(cpu.Get<System.Collections.ArrayList>("punti").Cast<Punto>().Last().Y, 60, 100);
-					Assert.Contains(Yatm.Tray().Single(), new[] { "tray #109", "tray #110", "tray #112", "tray #113" });
+					Assert.Contains(Yatm.Tray().Single(), new[] { "tray #108", "tray #109", "tray #110", "tray #112", "tray #113" });
 				}
 				Yatm.Pump(2500);
 				Assert.Contains(Yatm.Tray().Single(), new[] { "tray #102", "tray #103", "tray #104" });

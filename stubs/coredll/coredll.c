@@ -750,6 +750,21 @@ static Window *top_levels(Display *d, unsigned *count)
     return children;
 }
 
+/* The topmost shown window that is not a menu or the like. */
+static Window topmost(Display *d)
+{
+    unsigned count;
+    Window *windows = top_levels(d, &count), found = 0;
+    XWindowAttributes attributes;
+    for (int i = count - 1; !found && i >= 0; i--)
+        if (XGetWindowAttributes(d, windows[i], &attributes) && attributes.map_state == IsViewable
+            && !attributes.override_redirect)
+            found = windows[i];
+    if (windows)
+        XFree(windows);
+    return found;
+}
+
 HANDLE GetActiveWindow(void)
 {
     Display *d = take_display();
@@ -759,13 +774,8 @@ HANDLE GetActiveWindow(void)
         XGetInputFocus(d, &focus, &revert);
         if (is_window(d, focus))
             active = top_level(d, focus);
-        unsigned count;
-        Window *windows = top_levels(d, &count);
-        for (int i = count - 1; !active && i >= 0; i--)
-            if (is_viewable(d, windows[i]))
-                active = windows[i];
-        if (windows)
-            XFree(windows);
+        if (!active)
+            active = topmost(d);
     }
     give_display();
     return active;
@@ -822,21 +832,6 @@ static void activate(Display *d, Window w)
     XSetInputFocus(d, w ? w : PointerRoot, RevertToPointerRoot, CurrentTime);
     XChangeProperty(d, DefaultRootWindow(d), XInternAtom(d, "_NET_ACTIVE_WINDOW", False), XA_WINDOW, 32,
                     PropModeReplace, (unsigned char *)&w, 1);
-}
-
-/* The topmost shown window that is not a menu or the like. */
-static Window topmost(Display *d)
-{
-    unsigned count;
-    Window *windows = top_levels(d, &count), found = 0;
-    XWindowAttributes attributes;
-    for (int i = count - 1; !found && i >= 0; i--)
-        if (XGetWindowAttributes(d, windows[i], &attributes) && attributes.map_state == IsViewable
-            && !attributes.override_redirect)
-            found = windows[i];
-    if (windows)
-        XFree(windows);
-    return found;
 }
 
 /* A handle with its low bit set stands for the same window. */

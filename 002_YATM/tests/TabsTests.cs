@@ -123,7 +123,8 @@ namespace YATM.Tests
 					Assert.InRange(cpu.Get<System.Collections.ArrayList>("punti").Cast<Punto>().Last().Y, 60, 100);
 					Assert.Contains(Yatm.Tray().Single(), new[] { "tray #108", "tray #109", "tray #110", "tray #112", "tray #113" });
 				}
-				Yatm.Pump(2500);
+				// the last sample must start after the load has gone
+				Yatm.Pump(3500);
 				Assert.Contains(Yatm.Tray().Single(), new[] { "tray #102", "tray #103", "tray #104" });
 				Assert.Equal(1, new Settaggi().Carica("cpi"));
 

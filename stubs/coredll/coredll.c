@@ -387,11 +387,12 @@ BOOL Thread32Next(HANDLE snapshot, THREADENTRY32 *entry)
     return next_thread((SNAPSHOT *)snapshot, entry);
 }
 
-/* As on the device, a thread's id serves as its handle. Times are in 100 ns units. */
+/* As on the device, a thread's id serves as its handle. Times are in 100 ns units, of the thread
+   alone (/proc/ID/stat would add up all the threads of a process's main thread). */
 BOOL GetThreadTimes(HANDLE thread, uint64_t *creation, uint64_t *exit, uint64_t *kernel, uint64_t *user)
 {
     char path[64], stat[1024];
-    snprintf(path, sizeof path, "/proc/%d/stat", (int)thread);
+    snprintf(path, sizeof path, "/proc/%d/task/%d/stat", (int)thread, (int)thread);
     if (read_proc(path, stat, sizeof stat) < 0 || !strrchr(stat, ')'))
         return FALSE;
     unsigned long long utime = 0, stime = 0, start = 0;

@@ -42,6 +42,7 @@ namespace YATM.Tests
 			using (Yatm.Started sleep = new Yatm.Started("sleep", "300"))
 			using (Yatm.Started other = new Yatm.Started("mono", typeof(YaTM).Assembly.Location))
 			{
+				Yatm.WaitForWindow("YaTM");
 				Yatm.Run(f =>
 				{
 					string[][] rows = Yatm.Rows(f);
@@ -123,8 +124,7 @@ namespace YATM.Tests
 					Assert.InRange(cpu.Get<System.Collections.ArrayList>("punti").Cast<Punto>().Last().Y, 60, 100);
 					Assert.Contains(Yatm.Tray().Single(), new[] { "tray #108", "tray #109", "tray #110", "tray #112", "tray #113" });
 				}
-				// the last sample must start after the load has gone
-				Yatm.Pump(3500);
+				Yatm.Pump(2500);
 				Assert.Contains(Yatm.Tray().Single(), new[] { "tray #102", "tray #103", "tray #104" });
 				Assert.Equal(1, new Settaggi().Carica("cpi"));
 

@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Runtime.InteropServices;
-using System.Threading;
 using System.Windows.Forms;
 using Xunit;
 using YATM.ToolHelp;
@@ -48,6 +47,7 @@ namespace YATM.Tests
 		{
 			using (Yatm.Started other = new Yatm.Started("mono", typeof(YaTM).Assembly.Location))
 			{
+				Yatm.WaitForWindow("YaTM");
 				Yatm.Run(f =>
 				{
 					Yatm.Select(f, other.Id);
@@ -67,7 +67,8 @@ namespace YATM.Tests
 			using (Yatm.Started clock = new Yatm.Started("xclock"))
 			using (Yatm.Started eyes = new Yatm.Started("xeyes"))
 			{
-				Thread.Sleep(1500);
+				Yatm.WaitForWindow("xclock");
+				Yatm.WaitForWindow("xeyes");
 				Yatm.Run(f =>
 				{
 					Assert.Equal((uint)System.Diagnostics.Process.GetCurrentProcess().Id, Util.TrovaProcId(GetActiveWindow()));

@@ -147,6 +147,14 @@ namespace YATM.Tests
 			return Xdotool("search --name \"^tray #\" getwindowname %@").Split(new[] { '\n' }, StringSplitOptions.RemoveEmptyEntries);
 		}
 
+		/// <summary>Waits until a shown window has this title, so that its start is over.</summary>
+		public static void WaitForWindow(string title)
+		{
+			Stopwatch w = Stopwatch.StartNew();
+			while (Xdotool("search --onlyvisible --name \"^" + title + "$\"").Length == 0 && w.ElapsedMilliseconds < 20000)
+				Thread.Sleep(100);
+		}
+
 		public static void ClickTray()
 		{
 			Xdotool("search --name \"^tray #\" mousemove --window %1 4 4 click 1");

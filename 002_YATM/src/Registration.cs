@@ -20,6 +20,7 @@ namespace YATM
 		private Label labelCodice;
 		private TextBox textBoxCodice;
 		private Button buttonRegistra;
+		private Button buttonChiudi;
 
 		public Registration(Settaggi s, Timer timer)
 		{
@@ -57,6 +58,7 @@ namespace YATM
 			this.labelCodice = new System.Windows.Forms.Label();
 			this.textBoxCodice = new System.Windows.Forms.TextBox();
 			this.buttonRegistra = new System.Windows.Forms.Button();
+			this.buttonChiudi = new System.Windows.Forms.Button();
 			// 
 			// labelProgramma
 			// 
@@ -89,10 +91,17 @@ namespace YATM
 			// 
 			// buttonRegistra
 			// 
-			this.buttonRegistra.Location = new System.Drawing.Point(80, 140);
+			this.buttonRegistra.Location = new System.Drawing.Point(36, 140);
 			this.buttonRegistra.Size = new System.Drawing.Size(80, 24);
 			this.buttonRegistra.Text = "Register";
 			this.buttonRegistra.Click += new System.EventHandler(this.buttonRegistra_Click);
+			// 
+			// buttonChiudi
+			// 
+			this.buttonChiudi.DialogResult = System.Windows.Forms.DialogResult.Cancel;
+			this.buttonChiudi.Location = new System.Drawing.Point(124, 140);
+			this.buttonChiudi.Size = new System.Drawing.Size(80, 24);
+			this.buttonChiudi.Text = "Close";
 			// 
 			// Registration
 			// 
@@ -103,6 +112,8 @@ namespace YATM
 			this.Controls.Add(this.labelCodice);
 			this.Controls.Add(this.textBoxCodice);
 			this.Controls.Add(this.buttonRegistra);
+			this.Controls.Add(this.buttonChiudi);
+			this.CancelButton = this.buttonChiudi;
 			this.Text = "YaTM Registration";
 		}
 	}

@@ -1096,6 +1096,7 @@ namespace YATM
 			// 
 			// buttonRegister
 			// 
+			this.buttonRegister.Font = new System.Drawing.Font("Tahoma", 8F, System.Drawing.FontStyle.Regular);
 			this.buttonRegister.Location = new System.Drawing.Point(84, 240);
 			this.buttonRegister.Size = new System.Drawing.Size(72, 20);
 			this.buttonRegister.Text = "About";

@@ -143,7 +143,10 @@ namespace YATM.Tests
 							Yatm.Message(() => Yatm.Tap(dialog.Get<Button>("buttonRegistra")), DialogResult.OK));
 						Assert.True(dialog.Visible);
 					}
-				});
+					Yatm.Tap(dialog.Get<Button>("buttonChiudi"));
+				}, close: false);
+				// Escape, pressed on this display, closes it too
+				Yatm.Modal(() => Yatm.Tap(f.Get<Button>("buttonRegister")), dialog => Yatm.Xdotool("key Escape"), close: false);
 				Assert.True(f.Get<Timer>("timer").Enabled);
 			});
 			Assert.Null(new Settaggi().Carica("RegName"));

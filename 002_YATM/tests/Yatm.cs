@@ -98,9 +98,10 @@ namespace YATM.Tests
 
 		/// <summary>
 		/// Calls open, which shows a modal window; once it is up, inspect gets it, then the button
-		/// that gives answer is pressed (or the window is closed). Returns a message box's text.
+		/// that gives answer is pressed (or the window is closed, unless inspect closes it itself).
+		/// Returns a message box's text.
 		/// </summary>
-		public static string Modal(Action open, Action<Form> inspect, DialogResult answer = DialogResult.None)
+		public static string Modal(Action open, Action<Form> inspect, DialogResult answer = DialogResult.None, bool close = true)
 		{
 			string said = "";
 			Exception failure = null;
@@ -125,7 +126,7 @@ namespace YATM.Tests
 				Button b = f.Controls.OfType<Button>().FirstOrDefault(o => answer != DialogResult.None && o.Text.Replace("&", "") == answer.ToString());
 				if (b != null)
 					b.PerformClick();
-				else if (f.Visible)
+				else if ((close || failure != null) && f.Visible)
 					f.Close();
 			};
 			timer.Start();

@@ -892,14 +892,6 @@ static BOOL post_message(Display *d, HANDLE window, uint32_t message, HANDLE wPa
     return XSendEvent(d, window, False, NoEventMask, &event) != 0;
 }
 
-BOOL PostMessage(HANDLE window, uint32_t message, HANDLE wParam, HANDLE lParam)
-{
-    Display *d = take_display();
-    BOOL posted = d && post_message(d, window, message, wParam, lParam);
-    give_display();
-    return posted;
-}
-
 /* ---------------------------------------------------------------- the shell's tray */
 
 typedef struct {

@@ -413,9 +413,15 @@ namespace YATM
 					this.comboBoxSD.Items.Add(dis[i].FullName);
 				}
 				// Keeps the user's card selection across refreshes. When nothing was selected
-				// (-1), the first card is chosen.
-				this.comboBoxSD.SelectedIndex = Math.Max(selez,0);
+				// (-1), the first card is chosen; when cards went, at most the last one.
+				this.comboBoxSD.SelectedIndex = Math.Min(Math.Max(selez,0), dis.Length-1);
 			}			
+			else
+			{
+				// The last card went: it is no longer listed, and the SD figures say so.
+				this.comboBoxSD.Items.Clear();
+				this.AggiornaStatusSD();
+			}
 
 
 			//

@@ -78,9 +78,10 @@ namespace YATM.Windows.Forms
                 hb.Size= new Size(this.Width- BTHICK, BTHICK);
                 // When the vertical bar is also shown, its strip hides BTHICK more pixels, so the
                 // range grows by that much. For example, a minimum width of 300, a width of 240
-                // and both overflowing give 60 + 13 = 73.
+                // and both overflowing give 60 + 13 = 73. A drag stops at Maximum - LargeChange
+                // + 1, so LargeChange - 1 more lets it reach the end of that range.
                 hb.Maximum= minSize.Width- this.Width
-                    + ((minSize.Height> this.Height) ? BTHICK: 0);
+                    + ((minSize.Height> this.Height) ? BTHICK: 0) + hb.LargeChange- 1;
                 hb.Visible= true;
             }
             else
@@ -97,7 +98,7 @@ namespace YATM.Windows.Forms
                 vb.Location= new Point(this.Width- BTHICK, 0);
                 vb.Size= new Size(BTHICK, this.Height- BTHICK);
                 vb.Maximum= minSize.Height- this.Height
-                    + ((minSize.Width> this.Width)? BTHICK: 0);
+                    + ((minSize.Width> this.Width)? BTHICK: 0) + vb.LargeChange- 1;
                 vb.Visible= true;
             }
             else

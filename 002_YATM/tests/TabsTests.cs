@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Drawing;
 using System.Linq;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
@@ -60,18 +61,27 @@ namespace YATM.Tests
 			return new[] { double.Parse(m.Groups[1].Value), double.Parse(m.Groups[2].Value) };
 		}
 
+		/// <summary>Whether this machine has volumes of its own under /mnt or /media, which the device lists as cards.</summary>
+		private static bool Cards()
+		{
+			return File.ReadAllLines("/proc/mounts").Any(l => l.Split(' ')[1].StartsWith("/mnt/") || l.Split(' ')[1].StartsWith("/media/"));
+		}
+
 		[Fact]
 		public void InfoShowsRamStorageSdCardAndBattery()
 		{
 			string card = "/mnt/yatm-test-" + Guid.NewGuid().ToString("N").Substring(0, 8);
 			string battery = Path.Combine(Yatm.Root, "power", "BAT0");
-			Directory.CreateDirectory(card);
 			Directory.CreateDirectory(battery);
 			foreach (string[] v in new[] { new[] { "type", "Battery" }, new[] { "present", "1" }, new[] { "capacity", "50" },
 				new[] { "status", "Discharging" }, new[] { "energy_now", "10000000" }, new[] { "power_now", "5000000" } })
 				File.WriteAllText(Path.Combine(battery, v[0]), v[1] + "\n");
-			using (Yatm.Started mount = new Yatm.Started("mount", "-t tmpfs -o size=8m tmpfs " + card))
-				mount.Process.WaitForExit();
+			foreach (string c in new[] { card, card + "b" })
+			{
+				Directory.CreateDirectory(c);
+				using (Yatm.Started mount = new Yatm.Started("mount", "-t tmpfs -o size=8m tmpfs " + c))
+					mount.Process.WaitForExit();
+			}
 			try
 			{
 				Yatm.Run(f =>
@@ -85,19 +95,47 @@ namespace YATM.Tests
 					f.Get<ComboBox>("comboBoxSD").SelectedItem = card;
 					Assert.Equal("0.00/8.00 MB", f.Get<TextBox>("textBoxSD").Text);
 					Assert.Equal("120 minutes left", f.Get<TextBox>("textBoxBattery").Text);
+
+					// the second card chosen, then taken out: the first stays chosen
+					ComboBox sd = f.Get<ComboBox>("comboBoxSD");
+					sd.SelectedIndex = sd.Items.Count - 1;
+					using (Yatm.Started umount = new Yatm.Started("umount", card + "b"))
+						umount.Process.WaitForExit();
+					Yatm.Raise(f.Get<TabPage>("tabPageInfo"), "OnGotFocus", EventArgs.Empty);
+					Assert.Equal(card, sd.SelectedItem);
+					Assert.Equal("0.00/8.00 MB", f.Get<TextBox>("textBoxSD").Text);
+					// and the last card taken out is no longer listed
+					using (Yatm.Started umount = new Yatm.Started("umount", card))
+						umount.Process.WaitForExit();
+					Yatm.Raise(f.Get<TabPage>("tabPageInfo"), "OnGotFocus", EventArgs.Empty);
+					Assert.DoesNotContain(card, sd.Items.Cast<string>());
+					if (!Cards())
+						Assert.Equal("Not detected", f.Get<TextBox>("textBoxSD").Text);
+
+					// the scroll bar dragged to its end shows the bottom of the tab
+					f.Get<TabControl>("tabControl").SelectedIndex = 2;
+					Yatm.Pump(500);
+					Windows.Forms.AutoScrollPanel panel = f.Get<Windows.Forms.AutoScrollPanel>("panelInfo");
+					VScrollBar bar = panel.Get<VScrollBar>("vb");
+					Point thumb = bar.PointToScreen(new Point(bar.Width / 2, bar.Width + 4));
+					Yatm.Xdotool(string.Format("mousemove {0} {1} mousedown 1 sleep 0.2 mousemove {0} {2} sleep 0.2 mouseup 1", thumb.X, thumb.Y, thumb.Y + 400));
+					Yatm.Pump(500);
+					Assert.Equal(panel.ASMinSize.Height - panel.AreaUtile.Height, bar.Value);
 				});
 			}
 			finally
 			{
-				using (Yatm.Started umount = new Yatm.Started("umount", card))
-					umount.Process.WaitForExit();
-				Directory.Delete(card);
+				foreach (string c in new[] { card, card + "b" })
+				{
+					using (Yatm.Started umount = new Yatm.Started("umount", "-q " + c))
+						umount.Process.WaitForExit();
+					Directory.Delete(c);
+				}
 			}
 			Directory.Delete(battery, true);
-			bool cards = File.ReadAllLines("/proc/mounts").Any(l => l.Split(' ')[1].StartsWith("/mnt/") || l.Split(' ')[1].StartsWith("/media/"));
 			Yatm.Run(f =>
 			{
-				if (!cards)
+				if (!Cards())
 					Assert.Equal("Not detected", f.Get<TextBox>("textBoxSD").Text);
 				Assert.Equal("Unknown", f.Get<TextBox>("textBoxBattery").Text);
 			});

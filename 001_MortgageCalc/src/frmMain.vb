@@ -84,7 +84,12 @@ Public Class frmMain
         dblMortgageMonthlyPayment = 0 'this keeps a payment from being remembered if options change
         ' Standard annuity payment with monthly rate r = rate/1200 over term*12 months. For
         ' example, 100,000 at 6% for 30 years gives r = 0.005, n = 360 and about $599.55 a month.
-        dblMortgageMonthlyPayment = dblPrincipal * (dblInterest / 1200 / (1 - (1 + dblInterest / 1200) ^ (-intTerm * 12))) 'formula
+        ' At a rate of zero the principal is paid in equal parts.
+        If dblInterest = 0 Then
+            dblMortgageMonthlyPayment = dblPrincipal / (intTerm * 12)
+        Else
+            dblMortgageMonthlyPayment = dblPrincipal * (dblInterest / 1200 / (1 - (1 + dblInterest / 1200) ^ (-intTerm * 12))) 'formula
+        End If
         lblToPay.Text = (Format(dblMortgageMonthlyPayment, "$#,##0.00") & " Monthly Payment")
         dblCurrentMonthPrin = dblPrincipal
         dblBalance = dblMortgageMonthlyPayment

@@ -28,7 +28,7 @@ namespace YATM
             else
                 handle = ImageList_Create(16,
                                          16,
-                                         ILC_COLOR.ILC_COLOR,
+                                         ILC_COLOR.ILC_COLOR | ILC_COLOR.ILC_MASK,
                                          0,
                                          10);
         }

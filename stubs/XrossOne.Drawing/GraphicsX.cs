@@ -56,12 +56,18 @@ namespace XrossOne.Drawing
 		public void Resize(int width, int height)
 		{
 			if (buffer.Graphics != null)
-			{
-				buffer.Graphics.Dispose();
-				buffer.BufferedImage.Dispose();
-			}
+				Dispose();
 			buffer.BufferedImage = new Bitmap(System.Math.Max(width, 1), System.Math.Max(height, 1));
 			buffer.Graphics = Graphics.FromImage(buffer.BufferedImage);
+		}
+
+		/// <summary>
+		/// Releases the bitmap and what draws into it.
+		/// </summary>
+		public void Dispose()
+		{
+			buffer.Graphics.Dispose();
+			buffer.BufferedImage.Dispose();
 		}
 
 		public void Clear(Color color)

@@ -49,6 +49,7 @@ namespace YATM.Windows.Forms
 				{
 					components.Dispose();
 				}
+				g.Dispose();
 			}
 			base.Dispose( disposing );
 		}

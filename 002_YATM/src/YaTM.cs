@@ -418,9 +418,8 @@ namespace YATM
 			}			
 			else
 			{
-				// The last card went: it is no longer listed, and the SD figures say so.
+				// The last card went, so none is listed; AggiornaStatusSD below says so.
 				this.comboBoxSD.Items.Clear();
-				this.AggiornaStatusSD();
 			}
 
 

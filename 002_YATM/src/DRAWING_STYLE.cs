@@ -6,7 +6,6 @@ namespace YATM {
     /// </summary>
     [Flags]
     internal enum DRAWING_STYLE : uint {
-        // Fields
         ILD_BLEND25 = 2,
         ILD_BLEND50 = 4,
         ILD_MASK = 16,

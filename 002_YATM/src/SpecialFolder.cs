@@ -4,7 +4,6 @@ namespace YATM {
     /// intentional.
     /// </summary>
     internal enum SpecialFolder : int {
-        // Fields
         Programs = 2,
         Personal = 5,
         Favorites = 6,

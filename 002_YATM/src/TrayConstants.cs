@@ -5,7 +5,6 @@ namespace YATM {
 
     [Flags]
     internal enum TrayConstants : uint {
-        // Fields
         NIM_ADD = 0x00000000,
         NIM_MODIFY = 0x00000001,
         NIM_DELETE = 0x00000002,

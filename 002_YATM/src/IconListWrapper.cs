@@ -40,13 +40,13 @@ namespace YATM
             // The buffer is padded past the managed struct size so the shell has room to write its
             // strings. With SHGFI_USEFILEATTRIBUTES the shell works from the extension alone, so
             // ".txt" need not exist on disk.
-            int strLen = Marshal.SizeOf(sfi) + 520 + 160;
-            IntPtr psfi = Memory.AllocHLocal(strLen);
+            int nStructSize = Marshal.SizeOf(sfi) + 520 + 160;
+            IntPtr psfi = Memory.AllocHLocal(nStructSize);
             uint result = SHGetFileInfo(
                     ".txt",
-                    (uint)0,
+                    0,
                     psfi,
-                    (uint)strLen,
+                    (uint)nStructSize,
                     (uint)(
                         SHGetFileInfoConstants.SHGFI_USEFILEATTRIBUTES |
                         SHGetFileInfoConstants.SHGFI_SMALLICON |
@@ -55,9 +55,8 @@ namespace YATM
             // Only the return value is used here: with SHGFI_SYSICONINDEX it is the system image
             // list handle, so the buffer can be freed unread.
             Memory.FreeHLocal(psfi);
-            IntPtr hImgSmall = new IntPtr(result);
 
-            return hImgSmall;
+            return new IntPtr(result);
         }
 
         /// <summary>
@@ -103,7 +102,7 @@ namespace YATM
 
 
             }
-            catch (Exception ex)
+            catch (Exception)
             {
             }
 
@@ -148,7 +147,7 @@ namespace YATM
 
                     IntPtr ptrSHFILEINFO = Memory.AllocHLocal(nStructSize);
                     SHGetFileInfo(pathname,
-                                (uint)0,
+                                0,
                                 ptrSHFILEINFO,
                                 (uint)nStructSize,
                                 (uint)(
@@ -162,7 +161,7 @@ namespace YATM
                     return shfileInfo.iIcon;
                 }
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                
             }
@@ -187,7 +186,7 @@ namespace YATM
             {
                 ret = ImageList_RemoveAll(handle);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
             }
             return ret;

@@ -5,7 +5,6 @@ using System.Threading;
 using System.Windows.Forms;
 using Microsoft.WindowsCE.Forms;
 using YATM.ToolHelp;
-using YATM;
 using FILETIME = YATM.ToolHelp.FILETIME;
 
 namespace YATM
@@ -27,7 +26,7 @@ namespace YATM
 		private FILETIME ct, et, kt, ut;
 		private int now, inizio = 0, ritardo;
 		private Settaggi s;
-		private int INTAGG = 1000;
+		private int intUpdate = 1000;
 		private IntPtr[] iconeCpu;
 		private bool cpi = true;
 		private Graph gcpu, gmem;
@@ -50,9 +49,9 @@ namespace YATM
 			{
 				object o = s.Carica(INTAGGIORNAMENTO);
 				if (o != null)
-					INTAGG = Convert.ToInt32(o);
+					intUpdate = Convert.ToInt32(o);
 				else
-					s.Salva(INTAGGIORNAMENTO, INTAGG, Win32.RegistryValueKind.Unknown);
+					s.Salva(INTAGGIORNAMENTO, intUpdate, Win32.RegistryValueKind.Unknown);
 			}
 			//Carica le icone
 			this.iconeCpu = new IntPtr[12];
@@ -110,7 +109,7 @@ namespace YATM
 				{
 					// Waits in 100 ms steps for up to the interval plus 300 ms, then continues
 					// anyway. Example: an interval of 1000 gives 13 steps.
-					int count = INTAGG/100+3;
+					int count = intUpdate/100+3;
 					this.timerStop = true;
 					while (!timerStopped && count > 0)
 					{
@@ -148,14 +147,14 @@ namespace YATM
 		{
 			get
 			{
-				return INTAGG;
+				return intUpdate;
 			}
 			set
 			{
 				// Values outside the range are ignored, not clamped.
 				if (value >= 200 && value <= 5000)
 				{
-					INTAGG = value;
+					intUpdate = value;
 					if (s != null)
 						s.Salva(INTAGGIORNAMENTO, value, Win32.RegistryValueKind.Unknown);
 				}
@@ -185,7 +184,7 @@ namespace YATM
 		{
 			while (!timerStop)
 			{
-				Thread.Sleep(INTAGG);
+				Thread.Sleep(intUpdate);
 				// Checked again after the sleep so that no update starts once Dispose has asked
 				// the thread to stop.
 				if (!timerStop)

@@ -121,7 +121,7 @@ namespace YATM.Windows.Forms
 					g.FillEllipse(freeb,ClientRectangle);
 					// Each percent is 3.6 degrees, so 25 gives 90 and 100 gives the full 360;
 					// drawn over the whole ellipse so only the rest shows as free.
-					g.FillPie(occupiedb,ClientRectangle,0,(float)3.6*perc);
+					g.FillPie(occupiedb,ClientRectangle,0,3.6f*perc);
 				}
 				else
 				{

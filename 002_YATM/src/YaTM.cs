@@ -373,7 +373,7 @@ namespace YATM
 			
 				// ... allora lo aggiunge a lProcPerMostrare
 				// inoltre assicura l'univocità dei PID
-				for(i = 0; i < pl.Length; i++)
+				for(i = 0; i < processi.Length; i++)
 				{
 					// The entry is nulled once added, so a process with several windows is listed
 					// only once. The result follows window order, not snapshot order.
@@ -443,7 +443,7 @@ namespace YATM
 			// e.g. 64 MB total with 16 MB free gives 75.
 			if(freebytes > 0)
 			{
-				this.pieStorage.Percentage = (int)((((totalbytes-freebytes) * 100) / totalbytes));
+				this.pieStorage.Percentage = (int)((totalbytes-freebytes) * 100 / totalbytes);
 			}
 			else
 			{
@@ -478,7 +478,7 @@ namespace YATM
 				StorageCard.DiskFreeSpace dfs = StorageCard.GetDiskFreeSpace(this.comboBoxSD.SelectedItem.ToString());
 				// The same integer percentage as for storage, computed from the card's total and
 				// total-free bytes.
-				this.pieSdCard.Percentage = (int)((((dfs.TotalBytes - dfs.TotalFreeBytes) * 100) / dfs.TotalBytes));
+				this.pieSdCard.Percentage = (int)((dfs.TotalBytes - dfs.TotalFreeBytes) * 100 / dfs.TotalBytes);
 				this.textBoxSD.Text = String.Format("{0:F}/{1:F} MB", 
 					(dfs.TotalBytes - dfs.TotalFreeBytes)/(1024.0f * 1024.0f),
 					((dfs.TotalBytes)/(1024.0f * 1024.0f)));
@@ -744,7 +744,6 @@ namespace YATM
 					// and ni_Click is wired to it again.
 					this.ni.Click -= new System.EventHandler(this.ni_Click);
 					this.ni.Dispose();
-					this.traceCpu = null;
 					this.ni = new NotifyIcon("YaTM");
 					this.ni.Click += new System.EventHandler(this.ni_Click);
 					

@@ -15,9 +15,11 @@ packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //'
 runner="$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 status=0
 log=$(mktemp)
+# -noappdomain: Mono, unloading a test domain, can abort its timer thread in the middle of a sort
+# and then hang for good after the tests have finished; in the runner's own domain nothing is unloaded.
 for project in "${tests[@]}"; do
   dll="$(dirname "$project")/bin/Debug/net48/$(basename "${project%.*}").dll"
-  xvfb-run -a -s "-screen 0 800x600x24" mono "$runner" "$dll" -noshadow | tee -a "$log" || status=1
+  xvfb-run -a -s "-screen 0 800x600x24" mono "$runner" "$dll" -noshadow -noappdomain | tee -a "$log" || status=1
 done
 # one closing line for all the runs
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\).*/\1 \2 \3/p' "$log" |
